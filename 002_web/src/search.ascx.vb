@@ -33,5 +33,6 @@ Public Class search
         '在此处放置用户代码以初始化页面
     End Sub
     Sub s_click(ByVal sender As Object, ByVal e As EventArgs)
+        Response.Redirect("list1.aspx?sort=" & Server.UrlEncode(KeywordBox.Text))
     End Sub
 End Class

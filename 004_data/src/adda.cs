@@ -10,9 +10,9 @@ using brinolin.data;
 /// Adda 的摘要说明
 /// </summary>
 
-    public class adda
+    public class ArticleStore
     {
-        public adda()
+        public ArticleStore()
         {
         }
         public object addarticle(string title, Char sort, string content)

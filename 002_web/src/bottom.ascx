@@ -1,0 +1,2 @@
+<%@ Control Language="C#" AutoEventWireup="false" Inherits="web.BOTTOM" %>
+<hr /><p>brinolin</p>
