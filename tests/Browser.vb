@@ -3,8 +3,9 @@
 ''' posts the page last opened back with its hidden fields.
 ''' </summary>
 Public Class Browser
+    Public Shared ReadOnly Site As New Uri(If(Environment.GetEnvironmentVariable("BRINOLIN_SITE"), "http://127.0.0.1:8080/"))
     Private ReadOnly client As New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer}) With {
-        .BaseAddress = New Uri(If(Environment.GetEnvironmentVariable("BRINOLIN_SITE"), "http://127.0.0.1:8080/"))}
+        .BaseAddress = Site}
     Public Property Url As Uri
     Public Property Html As String
 

@@ -26,6 +26,20 @@ Public Class SiteTests
         Return Regex.Match(html, "classname=(\d+)"">[^<]*" & Regex.Escape(key)).Groups(1).Value
     End Function
 
+    ''' <summary>
+    ''' Takes the step three times and checks that the site then holds no more connections to the
+    ''' database (the port that web.config's dsn names) than before: each one went back to the pool.
+    ''' </summary>
+    Private Shared Sub ReleasesConnections(steps As Action)
+        Dim open = Function() NetworkInformation.IPGlobalProperties.GetIPGlobalProperties().GetActiveTcpConnections().
+            Count(Function(c) c.RemoteEndPoint.Port = 14330 AndAlso c.State = NetworkInformation.TcpState.Established)
+        Dim held = open()
+        For i = 1 To 3
+            steps()
+        Next
+        Assert.InRange(open(), 0, held)
+    End Sub
+
     Private Shared Function Section(html As String, id As String) As String
         Return Regex.Match(html, "<table id=""" & id & """.*?</table>", RegexOptions.Singleline).Value
     End Function
@@ -50,6 +64,7 @@ Public Class SiteTests
         Assert.Equal("", visitor.Text("lb_welcome"))
         visitor.Open("default.aspx?check=1")
         Assert.Equal("请先登录", visitor.Field("AddArticleButton"))
+        ReleasesConnections(Sub() visitor.Open("default.aspx"))
     End Sub
 
     <Fact>
@@ -71,6 +86,7 @@ Public Class SiteTests
         other.Open("reg.aspx")
         other.Post("usern", name, "PasswordBox", "p2", "ConfirmPasswordBox", "p2", "SubmitButton", "注册")
         Assert.Equal("用户名已被注册!", other.Text("MessageLabel"))
+        ReleasesConnections(Sub() other.Post("usern", name, "PasswordBox", "p2", "ConfirmPasswordBox", "p2", "SubmitButton", "注册"))
     End Sub
 
     <Fact>
@@ -85,7 +101,7 @@ Public Class SiteTests
         b.Post("logon1$UserNameBox", name, "logon1$PasswordBox", "x", "logon1$LoginButton", "登录")
         Assert.Equal("登录错误", b.Field("logon1$UserNameBox"))
         Assert.Equal("", b.Text("lb_welcome"))
-        b.Post("logon1$UserNameBox", name, "logon1$PasswordBox", Password, "logon1$LoginButton", "登录")
+        ReleasesConnections(Sub() b.Post("logon1$UserNameBox", name, "logon1$PasswordBox", Password, "logon1$LoginButton", "登录"))
         Assert.Equal("/default.aspx", b.Url.AbsolutePath)
         Assert.Equal(name & ",您好!", b.Text("lb_welcome"))
     End Sub
@@ -147,6 +163,8 @@ Public Class SiteTests
         Dim first = CInt(Regex.Match(b.Html, "点击: (\d+)").Groups(1).Value)
         b.Open("show1.aspx?classname=" & id)
         Assert.Equal(first + 1, CInt(Regex.Match(b.Html, "点击: (\d+)").Groups(1).Value))
+        Dim plain As New HttpClient With {.BaseAddress = Browser.Site}
+        ReleasesConnections(Sub() plain.GetAsync("show1.aspx?classname=x").Wait())
     End Sub
 
     <Fact>

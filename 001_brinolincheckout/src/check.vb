@@ -16,7 +16,8 @@ Public Class check
         Dim para As SqlParameter = sa1.Parameters.Add("@username", SqlDbType.VarChar, 40)
         para.Value = name
         Dim dr1 As SqlDataReader = sa1.ExecuteReader
-        Return dr1.Read
+        checkuser = dr1.Read
+        dc.conn.Close()
     End Function
 
 End Class

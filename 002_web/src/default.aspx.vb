@@ -99,6 +99,7 @@ Public Class default1
         Dim paraclass As SqlParameter = myadp.SelectCommand.Parameters.Add("@nameclass", SqlDbType.Char, 8)
         paraclass.Value = aclass
         myadp.Fill(ds, "article")
+        dc.conn.Close()
 
 
         ' This also leaves the view in dlasp1.DataSource, so dlasp1 holds whichever query ran last
@@ -121,6 +122,7 @@ Public Class default1
         myadp.SelectCommand.CommandType = 4
 
         myadp.Fill(ds, "article")
+        dc.conn.Close()
 
 
         dlasp1.DataSource = ds.Tables.Item("article").DefaultView

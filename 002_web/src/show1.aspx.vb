@@ -34,26 +34,29 @@ Public Class show1
         ' there.
         paramaterid.Value = id
 
-        Dim reader As SqlDataReader = mycmd.ExecuteReader()
+        Try
+            Dim reader As SqlDataReader = mycmd.ExecuteReader()
 
-        ' With no matching row, every field stays empty.
-        If (reader.Read()) Then
+            ' With no matching row, every field stays empty.
+            If (reader.Read()) Then
 
-            ' The ordinals 1, 2, 3 and 7 depend on the column order of sp_getArticleById.
-            title = Server.HtmlEncode(reader.GetString(1))
+                ' The ordinals 1, 2, 3 and 7 depend on the column order of sp_getArticleById.
+                title = Server.HtmlEncode(reader.GetString(1))
 
-            ' The text is encoded first and line breaks become <Br> after that, so the inserted
-            ' tags are not escaped.
-            content = Replace(Server.HtmlEncode(reader.GetString(2)), Chr(13) & Chr(10), "<Br>")
-            'replace 正常的空格，否则会被自动过到一行中
-            content = Replace(content, " ", "&nbsp;")
+                ' The text is encoded first and line breaks become <Br> after that, so the inserted
+                ' tags are not escaped.
+                content = Replace(Server.HtmlEncode(reader.GetString(2)), Chr(13) & Chr(10), "<Br>")
+                'replace 正常的空格，否则会被自动过到一行中
+                content = Replace(content, " ", "&nbsp;")
 
-            hints = CStr(reader.GetInt32(7))
+                hints = CStr(reader.GetInt32(7))
 
-            date1 = reader.GetDateTime(3)
-            reader.Close()
-        End If
-        dc.conn.Close()
+                date1 = reader.GetDateTime(3)
+                reader.Close()
+            End If
+        Finally
+            dc.conn.Close()
+        End Try
     End Function
 #Region " Web 窗体设计器生成的代码 "
 

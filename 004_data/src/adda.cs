@@ -37,8 +37,14 @@ using brinolin.data;
             //流入第三个参数
             SqlParameter cont = cmd.Parameters.Add("@content", SqlDbType.NText, 5000);
             cont.Value = content;
-            i = checked((short)cmd.ExecuteNonQuery());
-           conn.conn.Close();
+            try
+            {
+                i = checked((short)cmd.ExecuteNonQuery());
+            }
+            finally
+            {
+                conn.conn.Close();
+            }
             return i;
         }
 
@@ -58,8 +64,14 @@ using brinolin.data;
             artid = cmd.Parameters.Add("@articleid", SqlDbType.BigInt, 500);
             artid.Value = id;
 
-            i = checked((short)cmd.ExecuteNonQuery());
-            conn.conn.Close();
+            try
+            {
+                i = checked((short)cmd.ExecuteNonQuery());
+            }
+            finally
+            {
+                conn.conn.Close();
+            }
             return j;
         }
 
@@ -77,19 +89,25 @@ using brinolin.data;
             SqlParameter artid = cmd.Parameters.Add("@articleid", SqlDbType.BigInt);
             artid.Value = id;
             SqlDataReader rd;
-            rd = cmd.ExecuteReader();
-
-            if (rd.Read())
+            try
             {
-                string mytext = rd.GetString(1);
-                string myarticle = rd.GetString(2);
+                rd = cmd.ExecuteReader();
 
-                long h = rd.GetInt64(7);
-                DateTime b = rd.GetDateTime(3);
-                rd.Close();
+                if (rd.Read())
+                {
+                    string mytext = rd.GetString(1);
+                    string myarticle = rd.GetString(2);
+
+                    long h = rd.GetInt32(7);
+                    DateTime b = rd.GetDateTime(3);
+                    mydate = new object[] { mytext, myarticle, h, b };
+                    rd.Close();
+                }
             }
-
-            conn.conn.Close();
+            finally
+            {
+                conn.conn.Close();
+            }
             return mydate;
 
         }
@@ -126,8 +144,14 @@ using brinolin.data;
             SqlParameter m = cmd.Parameters.Add("@emial", SqlDbType.Char, 40);
             m.Value = mail;
 
-            i = cmd.ExecuteNonQuery();
-            conn.conn.Close();
+            try
+            {
+                i = cmd.ExecuteNonQuery();
+            }
+            finally
+            {
+                conn.conn.Close();
+            }
             return j;
         }
 

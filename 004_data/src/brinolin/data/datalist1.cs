@@ -28,6 +28,7 @@ namespace brinolin.data
             acla.Value = aclass;
             //执行选择并输出参数ds
             cmd.Fill(ds, "article");
+            con.conn.Close();
             return ds;
 
         }

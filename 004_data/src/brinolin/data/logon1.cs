@@ -42,7 +42,7 @@ namespace brinolin.data
             if (rd.Read())
             {
                 tfname = name;
-               
+                con.conn.Close();
             }
             else
             {
