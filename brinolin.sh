@@ -38,12 +38,12 @@ start() {
         -o "-p $pg_port -c listen_addresses=127.0.0.1 -c unix_socket_directories=''" start >/dev/null
     if [ -n "$new" ]; then
         psql -h 127.0.0.1 -p $pg_port -U postgres -qc "CREATE DATABASE brinolin"
-        psql -h 127.0.0.1 -p $pg_port -U postgres -d brinolin -v ON_ERROR_STOP=1 -qf 004_data/src/schema.sql
+        psql -h 127.0.0.1 -p $pg_port -U postgres -d brinolin -v ON_ERROR_STOP=1 -qf data/src/schema.sql
     fi
     dotnet stubs/sqlserver/bin/Debug/net10.0/sqlserver.dll $tds_port \
         "Host=127.0.0.1;Port=$pg_port;Username=postgres;Database=brinolin" >"$state/sqlserver.log" 2>&1 &
     echo $! >"$state/sqlserver.pid"
-    fastcgi-mono-server4 /applications=/:"$root/002_web/src/" /socket=tcp:127.0.0.1:9000 >"$state/fastcgi.log" 2>&1 &
+    fastcgi-mono-server4 /applications=/:"$root/web/src/" /socket=tcp:127.0.0.1:9000 >"$state/fastcgi.log" 2>&1 &
     echo $! >"$state/fastcgi.pid"
     nginx -p "$root/" -c nginx.conf -g "pid $state/nginx.pid; error_log $state/nginx.log;"
     for i in $(seq 120); do
