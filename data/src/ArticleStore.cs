@@ -7,7 +7,7 @@ using System.Data;
 using brinolin.data;
 
 /// <summary>
-/// Adda 的摘要说明
+/// ArticleStore 的摘要说明
 /// </summary>
 
     public class ArticleStore
