@@ -94,8 +94,7 @@ Public Class default1
         Dim myadp As New SqlDataAdapter
 
         myadp.SelectCommand = New SqlCommand("sp_getnewarticle", dc.conn)
-        ' 4 is CommandType.StoredProcedure.
-        myadp.SelectCommand.CommandType = 4
+        myadp.SelectCommand.CommandType = CommandType.StoredProcedure
         Dim paraclass As SqlParameter = myadp.SelectCommand.Parameters.Add("@nameclass", SqlDbType.Char, 8)
         paraclass.Value = aclass
         myadp.Fill(ds, "article")
@@ -119,7 +118,7 @@ Public Class default1
         Dim myadp As New SqlDataAdapter
 
         myadp.SelectCommand = New SqlCommand("sp_gethotarticle", dc.conn)
-        myadp.SelectCommand.CommandType = 4
+        myadp.SelectCommand.CommandType = CommandType.StoredProcedure
 
         myadp.Fill(ds, "article")
         dc.conn.Close()

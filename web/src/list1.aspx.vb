@@ -54,7 +54,7 @@ Public Class list1
         Dim myadp As New SqlClient.SqlDataAdapter
 
         myadp.SelectCommand = New SqlClient.SqlCommand("sp_getarticle", dc.conn)
-        myadp.SelectCommand.CommandType = 4
+        myadp.SelectCommand.CommandType = CommandType.StoredProcedure
         Dim paraclass As SqlClient.SqlParameter = myadp.SelectCommand.Parameters.Add("@nameclass", SqlDbType.Char, 8)
         ' The category is read from the request on every call, including paging postbacks from
         ' Grid_Change.

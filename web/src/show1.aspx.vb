@@ -27,7 +27,7 @@ Public Class show1
 
         Dim mycmd As New SqlCommand("sp_getArticleById", dc.conn)
 
-        mycmd.CommandType = 4
+        mycmd.CommandType = CommandType.StoredProcedure
 
         Dim paramaterid As SqlParameter = mycmd.Parameters.Add("@articleid", SqlDbType.BigInt)
         ' The string id is converted to BigInt when the command runs, so a non-numeric id fails
