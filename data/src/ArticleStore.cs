@@ -50,7 +50,6 @@ using brinolin.data;
 
         public object addHints(string id)
         {
-            object j = null;
             //调用SqlConnection类
             dataconnection conn = new dataconnection();
             conn.datac();
@@ -72,7 +71,7 @@ using brinolin.data;
             {
                 conn.conn.Close();
             }
-            return j;
+            return null;
         }
 
         public object getArticle(string id)
@@ -117,8 +116,6 @@ using brinolin.data;
             //调用SqlConnection类
             dataconnection conn = new dataconnection();
             conn.datac();
-            object j = null;
-            int i;
             //调用语句对象
             SqlCommand cmd;
             cmd = new SqlCommand("sp_adduser2", conn.conn);
@@ -146,13 +143,13 @@ using brinolin.data;
 
             try
             {
-                i = cmd.ExecuteNonQuery();
+                cmd.ExecuteNonQuery();
             }
             finally
             {
                 conn.conn.Close();
             }
-            return j;
+            return null;
         }
 
     }

@@ -22,8 +22,7 @@ namespace brinolin.data
             //创建SQL链接
             conn = new SqlConnection(constr);
             conn.Open();
-            object ara=null;
-           return ara;
+           return null;
         }
     }
 
@@ -37,7 +36,6 @@ namespace brinolin.data
         }
         public dataconnection  ballot(int id)
         {
-            dataconnection balconne=null;
             dataconnection conne = new dataconnection();
             //调用连接
             conne.datac();
@@ -52,7 +50,7 @@ namespace brinolin.data
             //增加操作
             cmd.ExecuteNonQuery();
             conne.conn.Close();
-            return balconne;
+            return null;
         }
 
         public object getballot()
@@ -60,7 +58,6 @@ namespace brinolin.data
            dataconnection conne = new dataconnection();
             //调用连接
             conne.datac();
-            object balco = null;
              //创建语句对象
             SqlCommand cmd = new SqlCommand("sp_getballot", conne.conn);
             //数据读取对象
@@ -76,7 +73,7 @@ namespace brinolin.data
             rd.Close();
   
             conne.conn.Close();
-            return balco;
+            return null;
         }
 
         public object getps(short i)
