@@ -10,7 +10,7 @@ Public Class addarticle1
         Dim ch As New brinolin.checkout.check
         Dim nam As String
         nam = CStr(Session("name"))
-        Dim i As Boolean = CBool(ch.isload(nam))
+        Dim i As Boolean = ch.isload(nam)
         If i = False Then
             Response.Redirect("default.aspx?check=1")
         End If

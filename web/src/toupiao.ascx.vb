@@ -67,7 +67,7 @@ Public Class ballot
             i = 7
         End If
         ba = New brinolin.data.databallot
-        ba.ballot(CInt(i))
+        ba.ballot(i)
         ' Page_Load already showed the counts from before this vote, so they are read again to
         ' include it.
         Call bt_show()
@@ -79,17 +79,17 @@ Public Class ballot
 
         ' Reads the counts for indexes 0 through 6 from getps.
         For i = 0 To 6
-            p(i) = CType(ba.getps(CType(i, Int16)), Long)
+            p(i) = ba.getps(i)
         Next
         ' Labels take the counts in reverse order: VoteLabel1 shows index 6 and VoteLabel7 shows
         ' index 0.
-        VoteLabel1.Text = CType(p(6), String)
-        VoteLabel2.Text = CType(p(5), String)
-        VoteLabel3.Text = CType(p(4), String)
-        VoteLabel4.Text = CType(p(3), String)
-        VoteLabel5.Text = CType(p(2), String)
-        VoteLabel6.Text = CType(p(1), String)
-        VoteLabel7.Text = CType(p(0), String)
+        VoteLabel1.Text = p(6)
+        VoteLabel2.Text = p(5)
+        VoteLabel3.Text = p(4)
+        VoteLabel4.Text = p(3)
+        VoteLabel5.Text = p(2)
+        VoteLabel6.Text = p(1)
+        VoteLabel7.Text = p(0)
 
     End Function
 
