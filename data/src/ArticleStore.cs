@@ -84,7 +84,7 @@ using brinolin.data;
             cmd = new SqlCommand("sp_getArticleById", conn.conn);
             //创建存储过程
             cmd.CommandType = CommandType.StoredProcedure;
-            object mydate = null;
+            object article = null;
             SqlParameter artid = cmd.Parameters.Add("@articleid", SqlDbType.BigInt);
             artid.Value = id;
             SqlDataReader rd;
@@ -94,12 +94,12 @@ using brinolin.data;
 
                 if (rd.Read())
                 {
-                    string mytext = rd.GetString(1);
-                    string myarticle = rd.GetString(2);
+                    string title = rd.GetString(1);
+                    string content = rd.GetString(2);
 
-                    long h = rd.GetInt32(7);
-                    DateTime b = rd.GetDateTime(3);
-                    mydate = new object[] { mytext, myarticle, h, b };
+                    long hints = rd.GetInt32(7);
+                    DateTime date = rd.GetDateTime(3);
+                    article = new object[] { title, content, hints, date };
                     rd.Close();
                 }
             }
@@ -107,7 +107,7 @@ using brinolin.data;
             {
                 conn.conn.Close();
             }
-            return mydate;
+            return article;
 
         }
 
