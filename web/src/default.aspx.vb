@@ -46,33 +46,33 @@ Public Class default1
         End If
 
         '从数据库中取出文章列表按照分类
-        Const natts As Char = "a"
+        Const aspSort As Char = "a"
         ' These letters must match the sort codes list1 maps to titles: a ASP, h HTML, n news, t
         ' ASP.NET, x jokes, g stories.
-        dlasp1.DataSource = getlist(natts)
+        dlasp1.DataSource = getlist(aspSort)
         dlasp1.DataBind()
 
-        Const natts1 As Char = "h"
-        HtmlList.DataSource = getlist(natts1)
+        Const htmlSort As Char = "h"
+        HtmlList.DataSource = getlist(htmlSort)
         HtmlList.DataBind()
 
 
-        Const natts11 As Char = "n"
-        NewsList.DataSource = getlist(natts11)
+        Const newsSort As Char = "n"
+        NewsList.DataSource = getlist(newsSort)
         NewsList.DataBind()
 
 
-        Const natts12 As Char = "t"
-        dlnet1.DataSource = getlist(natts12)
+        Const netSort As Char = "t"
+        dlnet1.DataSource = getlist(netSort)
         dlnet1.DataBind()
 
-        Const natts13 As Char = "x"
-        JokeList.DataSource = getlist(natts13)
+        Const jokeSort As Char = "x"
+        JokeList.DataSource = getlist(jokeSort)
         JokeList.DataBind()
 
 
-        Const natts14 As Char = "g"
-        StoryList.DataSource = getlist(natts14)
+        Const storySort As Char = "g"
+        StoryList.DataSource = getlist(storySort)
         StoryList.DataBind()
         '热门文章
         dlhot1.DataSource = gethot()
