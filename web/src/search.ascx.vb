@@ -1,6 +1,5 @@
 ''' <summary>
-''' Unlike the other controls, this class is not inside Namespace web, so the Inherits attribute in
-''' its markup must name it without the web prefix.
+''' Search box that sends the typed keyword to list1.aspx as its sort value.
 ''' </summary>
 Public Class search
     Inherits System.Web.UI.UserControl
